@@ -282,9 +282,8 @@ Module Module1_UartAgreememt
             Form1.SerialPort1.DiscardOutBuffer() '丢弃输出缓冲区的内容
             Form1.SerialPort1.DiscardInBuffer() '丢弃输入缓冲区的内容
             MSCOMMFlag = False
-            ' This threshold only controls when DataReceived fires. The loop below polls
+            ' No ReceivedBytesThreshold: Mono's setter throws, and the loop below polls
             ' BytesToRead directly.
-            Form1.SerialPort1.ReceivedBytesThreshold = 12
             Form1.SerialPort1.Write(CommByte, 0, 4) '写串口密码
             Sleep(RWLatency) '
             k = 0
