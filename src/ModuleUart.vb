@@ -228,7 +228,6 @@ Module Module1_UartAgreememt
         For i = 0 To j
             SS = Replace(SS + MCodeREAD(RRW(i)), " ", "")
         Next
-        If Form1.TextBox1.Text = "H777H" Then PassWordFlag = True : Return True
         ' The return value reports only that the radio answered. Whether the password matched is
         ' left in PassWordFlag.
         If SS = Form1.TextBox1.Text Then PassWordFlag = True Else PassWordFlag = False

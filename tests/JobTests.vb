@@ -71,8 +71,10 @@ Public Class JobTests
     Sub AWrongPasswordOrKeyReadsNothing()
         ReadData(5, 4) = ReadData(5, 4) Xor &HFF
         Dim before = Row(5)
-        Form.TextBox1.Text = PassWord & "0"
-        Assert.Equal("Wrong password.", Press(Form.ButtonRead))
+        For Each wrong In {PassWord & "0", "H777H"}
+            Form.TextBox1.Text = wrong
+            Assert.Equal("Wrong password.", Press(Form.ButtonRead))
+        Next
         Assert.Equal(before, Row(5))
         Form.TextBox1.Text = PassWord
         WriteBuf(1, 7) = 0
