@@ -320,9 +320,6 @@ Module Module1_UartAgreememt
     Function WriteData(A As Integer, B As Integer) As Boolean
         Dim WriteCount As Integer
         Dim LL As Integer
-        ' Any runtime error in this function is skipped silently, and execution continues with the
-        ' next statement.
-        On Error Resume Next
         Dim j As Integer, k As Long, i As Integer, s_j As Byte, KM As Boolean, x As Integer, KG As Integer
         Dim CommByte(3) As Byte, TWMM(11) As Byte, tt As String, KK As String, OneByte(0) As Byte
         Dim MCcode() As Byte
@@ -330,7 +327,8 @@ Module Module1_UartAgreememt
         WRITEMIMA() 'C1 00   C100 C0F8  只对NF4 NF8有用
         OneByte(0) = &H6
         Form2.ProgressBar1.Maximum = B - A + 1 '赋值进度栏，初始化，最大值，最小值----
-        Form1.SerialPort1.ReceivedBytesThreshold = 100
+        ' No ReceivedBytesThreshold: Mono's setter throws, and the loops below poll BytesToRead
+        ' directly.
         Form1.SerialPort1.DiscardOutBuffer() '丢弃输出缓冲区的内容
         Form1.SerialPort1.DiscardInBuffer() '丢弃输入缓冲区的内容
         Form1.SerialPort1.Write(OneByte, 0, 1) '写串口密码----
@@ -353,7 +351,6 @@ Module Module1_UartAgreememt
         Else
             Return False
         End If
-SS:
         For i = A To B   '给相应的数组元素赋值
             ' Each frame is 87 (&H57) followed by bytes 1 to 11 of the ReadData row. The read-back
             ' below reuses bytes 1 to 3 of the row, so it targets the same block.
@@ -367,6 +364,7 @@ SS:
                 CommByte(j) = ReadData(i, j)
             Next j
             s_j = 0
+SS:
             s_j = s_j + 1
             Form1.SerialPort1.DiscardOutBuffer() '丢弃输出缓冲区的内容
             Form1.SerialPort1.DiscardInBuffer() '丢弃输入缓冲区的内容
@@ -380,7 +378,7 @@ SS:
             Loop Until k > TIMEREAD Or LL = 1
             If k > TIMEREAD Then
                 If s_j > 2 Then RWLatency = RWLatency + 25 : Return False
-                ' A timeout also restarts from block A.
+                ' A timeout sends this block again.
                 GoTo SS  ' 重复指令
             End If
             If k = 1 And RWLatency > 14 Then
@@ -391,9 +389,9 @@ SS:
             ReDim MCcode(Form1.SerialPort1.BytesToRead - 1)
             Form1.SerialPort1.Read(MCcode, 0, Form1.SerialPort1.BytesToRead) '从input buffer中读取数据
             WriteCount = WriteCount + 1
-            ' WriteCount counts every frame sent, including frames resent after a restart. Only
-            ' the 3rd to 34th acknowledgements are checked and read back. Other frames are
-            ' accepted without looking at the reply byte.
+            ' WriteCount counts every frame sent, including frames sent again. Only the 3rd to
+            ' 34th acknowledgements are checked and read back. Other frames are accepted without
+            ' looking at the reply byte.
             If WriteCount > 2 And WriteCount < 35 Then  ' 由于第一次C0开始写工程缓冲，事实上写IAP缓冲第二次开始   20130610 也需要编程
                 Select Case MCcode(0)
                     Case 6   '——写正确编程结果← 06 在至多5次写入内上正确编程.正确时INTZ=MCcode[0]=06
@@ -422,8 +420,7 @@ SS:
                             If LL = 12 Then
                                 For x = 1 To 11
                                     If MCcode(x) <> TWMM(x) Then
-                                        ' A mismatch jumps to SS, which restarts the whole range
-                                        ' from block A, not just this block.
+                                        ' A mismatch jumps to SS, which sends this block again.
                                         Sleep(20) : KM = False : GoTo SS
                                     End If
                                 Next x

@@ -105,6 +105,43 @@ Public Class JobTests
         Assert.Equal(written, Enumerable.Range(5, 126).Select(AddressOf Block))
     End Sub
 
+    ' Writes to a stand-in radio of its own on a second port, which gets the signal (STOP: it
+    ' falls silent; TERM: it goes, as when the cable is pulled) once block n is written.
+    Function WriteUntil(signal As String, n As Integer) As String
+        Dim image = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        Dim bar = Global.Analog1.My.MyProject.Forms.Form2.ProgressBar1, done As New Threading.ManualResetEventSlim
+        Dim id = Run(Environment.GetEnvironmentVariable("RADIO_STUB"), $"start /dev/ttyUSB1 {PassWord} {image}")
+        bar.Value = 0
+        Dim radio = Task.Run(Sub()
+                                 Threading.SpinWait.SpinUntil(Function() bar.Value >= n OrElse done.IsSet)
+                                 Run("kill", $"-{signal} {id}")
+                                 If Not done.Wait(10000) Then Run("kill", $"-CONT {id}")
+                             End Sub)
+        Form.COMStatus.Text = "/dev/ttyUSB1"
+        Try
+            Return Press(Form.ButtonWrite)
+        Finally
+            done.Set()
+            radio.Wait()
+            Run("kill", id)
+            Run("kill", $"-CONT {id}")
+            IO.File.Delete(image)
+        End Try
+    End Function
+    Function Run(program As String, args As String) As String
+        Dim p = Process.Start(New ProcessStartInfo(program, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim output = p.StandardOutput.ReadToEnd().Trim()
+        p.WaitForExit()
+        Return output
+    End Function
+
+    <Fact>
+    Sub AWriteFailsWhenTheRadioFallsSilentOrGoesAway()
+        Assert.Equal("Read.", Press(Form.ButtonRead))
+        Assert.Equal("Write failed.", WriteUntil("STOP", 60))
+        Assert.StartsWith("Write failed: ", WriteUntil("TERM", 60))
+    End Sub
+
     <Fact>
     Sub SaveWritesTheModelKeyAndEachBlockInHex()
         Assert.Equal("Read.", Press(Form.ButtonRead))
