@@ -145,7 +145,7 @@ Module Module1_UartAgreememt
                 mn = Form1.SerialPort1.BytesToRead
                 Sleep(10)
             Loop Until k > TIMEREAD Or mn = 1
-            If k < TIMEREAD Then
+            If k <= TIMEREAD Then
                 RRW = Nothing
                 ReDim RRW(Form1.SerialPort1.BytesToRead - 1) '
                 Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '从input buffer中读取数据
