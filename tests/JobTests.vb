@@ -2,7 +2,7 @@
 
 ' The jobs as a user runs them, through Form1's buttons, against the stand-in radio that
 ' tests/run starts (its port, password and memory image come in RADIO_PORT, RADIO_PASSWORD
-' and RADIO_IMAGE).
+' and RADIO_IMAGE; RADIO_STUB is radio.sh, which starts another).
 Public Class JobTests
     ReadOnly Port As String = Environment.GetEnvironmentVariable("RADIO_PORT")
     ReadOnly PassWord As String = Environment.GetEnvironmentVariable("RADIO_PASSWORD")
