@@ -121,7 +121,7 @@ Module Module1_UartAgreememt
     End Sub
     Function Connect() As Boolean  '确定不停电空中下载功能，
 
-        Dim i As Integer, j As Integer, k As Long, mn As Long, n As Integer
+        Dim j As Integer, k As Long, mn As Long, n As Integer
         Dim KeyByte(7) As Byte
         Connect = True      '开始屏蔽
         PassWordFlag = True
@@ -149,7 +149,6 @@ Module Module1_UartAgreememt
                 RRW = Nothing
                 ReDim RRW(Form1.SerialPort1.BytesToRead - 1) '
                 Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '从input buffer中读取数据
-                j = UBound(RRW) '
                 If RRW(0) = &H6 Then Return True '如果密码正确，则返回的数据应该为6。
             End If     'if  k<timeread then
         Next
@@ -160,11 +159,7 @@ Module Module1_UartAgreememt
         '目的，在连接的基础上，发指令C701RAD 利用返回字符串确定密码验证是否成功
         Dim i As Integer, k As Long, j As Integer
         Dim KeyByte(6) As Byte, AcomByte(0) As Byte, NComByte(0) As Byte, EEByte(0) As Byte
-        Dim Mcode As Integer
-        Dim CC As Boolean
         Dim SS As String
-        Dim TT As Byte
-        Dim AA(3) As Byte
         '发送之前必须要发一次
         'C701RAD已经连接
         MiMa = True
@@ -203,7 +198,6 @@ Module Module1_UartAgreememt
         RRW = Nothing
         ReDim RRW(Form1.SerialPort1.BytesToRead - 1) '
         Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '从input buffer中读取数据
-        j = UBound(RRW) '
         If RRW(0) <> &H6 Then Return False
         '——密码验证← 06  (表示密码验证正确)
 
@@ -240,10 +234,9 @@ Module Module1_UartAgreememt
         If n < &H10 Then ToHexByte = "0" & ToHexByte
     End Function
     Function ReadFQData(A As Integer, B As Integer) As Boolean '读多组数据，地址A---B，用CopyReadData
-        Dim i As Integer, x As Short, j As Integer
+        Dim i As Integer, j As Integer
         Dim k As Long
         Dim CommByte(3) As Byte, OneByte(0) As Byte
-        Dim MCcode(12) As Byte
         '$$$$$从C000-CFFF读数据，默认密码password()都是0，可省去FFFFFFFF的发送
         OneByte(0) = &H6
         ' ProgressBar1.Value must be 0 on entry. B - A + 1 increments then reach Maximum exactly.
@@ -274,7 +267,6 @@ Module Module1_UartAgreememt
             Return False '
         End If
         For i = A To B '给相应的数组元素赋值
-            x = 2
             For j = 0 To 3
                 CommByte(j) = WriteBuf(i, j)
             Next j
@@ -306,7 +298,6 @@ Module Module1_UartAgreememt
             '赋值进度栏，初始化，最大值，最小值----
             Form2.ProgressBar1.Value += 1 '---第i次赋值第i个值
         Next i
-        Dim tmp As Byte
         Dim StrTmp(0) As Byte
         ' &H62 ends the session after the last block.
         StrTmp(0) = &H62
@@ -320,8 +311,8 @@ Module Module1_UartAgreememt
     Function WriteData(A As Integer, B As Integer) As Boolean
         Dim WriteCount As Integer
         Dim LL As Integer
-        Dim j As Integer, k As Long, i As Integer, s_j As Byte, KM As Boolean, x As Integer, KG As Integer
-        Dim CommByte(3) As Byte, TWMM(11) As Byte, tt As String, KK As String, OneByte(0) As Byte
+        Dim j As Integer, k As Long, i As Integer, s_j As Byte, x As Integer, KG As Integer
+        Dim CommByte(3) As Byte, TWMM(11) As Byte, KK As String, OneByte(0) As Byte
         Dim MCcode() As Byte
         '$$$$$$////地址不是连续的
         WRITEMIMA() 'C1 00   C100 C0F8  只对NF4 NF8有用
@@ -359,7 +350,6 @@ Module Module1_UartAgreememt
                 TWMM(j) = ReadData(i, j)
             Next j
             KK = ""
-            tt = Array_string(TWMM, 0, 12)    ' 待写数据
             For j = 1 To 3
                 CommByte(j) = ReadData(i, j)
             Next j
@@ -401,7 +391,7 @@ SS:
                             Form1.SerialPort1.DiscardInBuffer() '丢弃输入缓冲区的内容
                             Form1.SerialPort1.Write(CommByte, 0, 4) '
                             Sleep(20)
-                            KM = False : KK = Array_string(CommByte, 0, 4)
+                            KK = Array_string(CommByte, 0, 4)
                             k = 0
                             Do
                                 k = k + 1
@@ -411,7 +401,6 @@ SS:
                             If LL > 0 Then
                                 ReDim MCcode(LL - 1)
                                 Form1.SerialPort1.Read(MCcode, 0, Form1.SerialPort1.BytesToRead) '从input buffer中读取数据
-                                tt = Array_string(TWMM, 0, 12)
                             Else
                                 KK = "error"
                             End If
@@ -421,7 +410,7 @@ SS:
                                 For x = 1 To 11
                                     If MCcode(x) <> TWMM(x) Then
                                         ' A mismatch jumps to SS, which sends this block again.
-                                        Sleep(20) : KM = False : GoTo SS
+                                        Sleep(20) : GoTo SS
                                     End If
                                 Next x
                                 Exit For
@@ -435,7 +424,7 @@ SS:
             Form2.ProgressBar1.Value += 1 '进度栏进一位
         Next i
 
-        Dim tmp As Byte, StrTmp(0) As Byte  ' 串口密码是从串口缓冲重新读取数据，全部重新读取
+        Dim StrTmp(0) As Byte  ' 串口密码是从串口缓冲重新读取数据，全部重新读取
         StrTmp(0) = &H62
         Form1.SerialPort1.DiscardOutBuffer() '丢弃输出缓冲区的内容
         Form1.SerialPort1.DiscardInBuffer() '丢弃输入缓冲区的内容
