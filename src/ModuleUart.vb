@@ -444,8 +444,7 @@ SS:
         For b = p1 To p2 - 1
             S = S & " " & ToHexByte(A(b))
         Next b
-        Array_string = Trim(S)
-        Return Array_string
+        Return Trim(S)
     End Function
 End Module
 
