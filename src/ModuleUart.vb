@@ -92,7 +92,7 @@ Module Module1_UartAgreememt
         Dim i As Integer
         Dim n As Integer
         Dim T As String
-        Dim tmpStr As Integer
+        Dim tmpValue As Integer
         T = Trim(S)
         i = -1
         Do
@@ -102,16 +102,16 @@ Module Module1_UartAgreememt
             Select Case n
                 Case 0  '最后一个数
                     If Len(T) = 2 Then
-                        tmpStr = Val("&H" & T)
+                        tmpValue = Val("&H" & T)
                         i = i + 1
-                        WriteBuf(P, i) = tmpStr
+                        WriteBuf(P, i) = tmpValue
                     Else
                         Exit Sub
                     End If
                 Case 3
-                    tmpStr = Val("&H" & Mid(T, 1, 2))
+                    tmpValue = Val("&H" & Mid(T, 1, 2))
                     i = i + 1
-                    WriteBuf(P, i) = tmpStr
+                    WriteBuf(P, i) = tmpValue
                     T = Trim(Mid(T, n + 1, Len(T) - n))
             End Select
         Loop Until n = 0
